@@ -38,7 +38,7 @@ Partial Class Inventory_PackingManagement
     Dim Zero As Decimal = 0.0
     Dim docData As RequestAndPrepareBatch_Data
     Dim objInv As POSInventoryPOROModule.POSInventoryPOROModule
-    Dim InvC As Globalization.CultureInfo
+    Dim InvC As System.Globalization.CultureInfo
     Dim InvId As Integer = 1
     Dim toInvID As Integer = 0
     Dim langID As Integer = 2

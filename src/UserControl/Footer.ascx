@@ -1,0 +1,2 @@
+<%@ Control Language="vb" AutoEventWireup="false" Inherits="UserControl_Footer" %>
+<div class="footer"></div>
