@@ -1,5 +1,3 @@
-Imports System.Web.Security
-
 Public Class Logout
     Inherits System.Web.UI.Page
 

@@ -1,5 +1,3 @@
-Imports System.Text.RegularExpressions
-
 ' Work inside a batch: add and remove request documents, save the matrix's amounts, export, print
 ' and search links (J5, J6, J7, J11, J12), and the rules under them.
 <TestFixture>

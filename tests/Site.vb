@@ -1,7 +1,3 @@
-Imports System.Net
-Imports System.Net.Http
-Imports System.Text.RegularExpressions
-Imports System.Web
 Imports POSMySQL.POSControl
 
 ' A browser on the started site (run.sh sets SITE_URL), and the site's database for the data a test inserts.
