@@ -8,22 +8,23 @@ Namespace POSMySQL.POSControl
             Return conn
         End Function
 
-        Public Function List(ByVal sql As String, ByVal conn As MySqlConnection, ParamArray values() As Object) As DataTable
+        ' The values are the parameters @p0, @p1, ... of the SQL.
+        Private Function Command(ByVal sql As String, ByVal conn As MySqlConnection, ByVal values() As Object) As MySqlCommand
             Dim cmd As New MySqlCommand(sql, conn)
             For i As Integer = 0 To values.Length - 1
                 cmd.Parameters.AddWithValue("@p" & i, values(i))
             Next
+            Return cmd
+        End Function
+
+        Public Function List(ByVal sql As String, ByVal conn As MySqlConnection, ParamArray values() As Object) As DataTable
             Dim dt As New DataTable
-            Call New MySqlDataAdapter(cmd).Fill(dt)
+            Call New MySqlDataAdapter(Command(sql, conn, values)).Fill(dt)
             Return dt
         End Function
 
         Public Function Execute(ByVal sql As String, ByVal conn As MySqlConnection, ParamArray values() As Object) As Integer
-            Dim cmd As New MySqlCommand(sql, conn)
-            For i As Integer = 0 To values.Length - 1
-                cmd.Parameters.AddWithValue("@p" & i, values(i))
-            Next
-            Return cmd.ExecuteNonQuery()
+            Return Command(sql, conn, values).ExecuteNonQuery()
         End Function
 
     End Class
