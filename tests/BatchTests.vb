@@ -6,14 +6,6 @@ Imports POSMySQL.POSControl
 <TestFixture>
 Public Class BatchTests
 
-    Private Shared Function Fields(ParamArray pairs() As String) As Dictionary(Of String, String)
-        Dim d As New Dictionary(Of String, String)
-        For i As Integer = 0 To pairs.Length - 1 Step 2
-            d(pairs(i)) = pairs(i + 1)
-        Next
-        Return d
-    End Function
-
     Private Shared Function Batch(ByVal id As Integer) As DataRow
         Return Site.Query("SELECT * FROM documentbatch WHERE DocumentBatchID = @p0", id).Rows(0)
     End Function
@@ -85,14 +77,14 @@ Public Class BatchTests
         Dim staff As Integer = Site.NewStaff()
         Dim id As Integer = browser.NewBatch(staff)
         Dim due As Date = Today.AddDays(1)
-        browser.Click("btnSave", Fields("RdoDues_DdlDay", due.Day, "RdoDues_DdlMonth", due.Month, "RdoDues_DdlYear", due.Year, "txtNote", "Fragile"))
+        browser.Click("btnSave", Site.Fields("RdoDues_DdlDay", due.Day, "RdoDues_DdlMonth", due.Month, "RdoDues_DdlYear", due.Year, "txtNote", "Fragile"))
         StringAssert.Contains("Action=2&DocumentID=" & id, browser.Location)
         StringAssert.Contains("Fragile</textarea>", browser.Html)
         Assert.That(Batch(id)("BatchDeliveryDate"), [Is].EqualTo(due))
         Assert.That(Batch(id)("UpdateStaffID"), [Is].EqualTo(staff))
-        browser.Click("btnSave", Fields("RdoDues_DdlDay", "31", "RdoDues_DdlMonth", "2", "RdoDues_DdlYear", due.Year, "txtNote", "Never"))
+        browser.Click("btnSave", Site.Fields("RdoDues_DdlDay", "31", "RdoDues_DdlMonth", "2", "RdoDues_DdlYear", due.Year, "txtNote", "Never"))
         Assert.That(Batch(id)("BatchNote"), [Is].EqualTo("Fragile"), "31 February saves nothing")
-        browser.Click("btnSave", Fields("RdoDues_DdlDay", "-1", "RdoDues_DdlMonth", "-1", "RdoDues_DdlYear", "-1", "txtNote", "No due date"))
+        browser.Click("btnSave", Site.Fields("RdoDues_DdlDay", "-1", "RdoDues_DdlMonth", "-1", "RdoDues_DdlYear", "-1", "txtNote", "No due date"))
         Assert.That(Batch(id)("BatchNote"), [Is].EqualTo("No due date"))
         Assert.That(Batch(id)("BatchDeliveryDate"), [Is].EqualTo(DBNull.Value))
     End Sub

@@ -45,11 +45,11 @@ Public Class MatrixTests
         Dim second As Integer = Site.NewRequest(branch, material, 5)
         Dim id As Integer = browser.NewBatch(staff, first, second)
         Assert.That(Cell(id, material, branch), [Is].EqualTo(7D))
-        browser.Click("btnDelete", New Dictionary(Of String, String) From {{"chk", first & "-" & branch}})
+        browser.Click("btnDelete", Site.Fields("chk", first & "-" & branch))
         StringAssert.DoesNotContain(">RQ" & first & "</a>", browser.Html)
         StringAssert.Contains(">RQ" & second & "</a>", browser.Html)
         Assert.That(Cell(id, material, branch), [Is].EqualTo(5D))
-        browser.Click("btnDelete", New Dictionary(Of String, String) From {{"chk", second & "-" & branch}})
+        browser.Click("btnDelete", Site.Fields("chk", second & "-" & branch))
         StringAssert.Contains("Found 0  record(s)", browser.Html)
         Assert.That(Cell(id, material, branch), [Is].Null)
     End Sub
@@ -63,7 +63,7 @@ Public Class MatrixTests
         Dim branchA As Integer = Site.NewBranch()
         Dim branchB As Integer = Site.NewBranch()
         Dim id As Integer = browser.NewBatch(staff, Site.NewRequest(branchA, material, 2), Site.NewRequest(branchB, other, 1))
-        SaveAll(browser, staff, id, New Dictionary(Of String, String) From {{material & "_" & branchA, "6"}, {material & "_" & branchB, "4"}})
+        SaveAll(browser, staff, id, Site.Fields(material & "_" & branchA, "6", material & "_" & branchB, "4"))
         Assert.That(Cell(id, material, branchA), [Is].EqualTo(6D))
         Assert.That(Cell(id, material, branchB), [Is].EqualTo(4D), "a cell that had none")
         StringAssert.Contains("StartTime: ", IO.File.ReadAllText(IO.Path.Combine(TestContext.CurrentContext.TestDirectory, "../../../../src/LogFiles/PackingDocument/SaveAllMaterials_" & Today.ToString("yyyyMMdd") & ".txt")))
@@ -73,7 +73,7 @@ Public Class MatrixTests
         Dim page As String = browser.Html
         For Each export As String In {"btnExprotToExcel", "ddlPrint"}
             browser.Html = page
-            browser.Click(export, New Dictionary(Of String, String) From {{"ddlPrint", "4"}})
+            browser.Click(export, Site.Fields("ddlPrint", "4"))
             StringAssert.EndsWith(".xls", browser.Response.Content.Headers.ContentDisposition.FileName, export)
             StringAssert.Contains("<td style=""text-align:center;"">6.00</td><td style=""text-align:center;"">4.00</td><td style=""text-align:center;"">10.00</td>", browser.Html, export)
         Next
@@ -92,7 +92,7 @@ Public Class MatrixTests
             {"3", "window.open('PackingManagementSummary.aspx?" & ids & "&selInvID=1'"}}
         For Each choice In expected
             browser.Html = page
-            StringAssert.Contains(choice.Value, browser.Click("ddlPrint", New Dictionary(Of String, String) From {{"ddlPrint", choice.Key}}), "print " & choice.Key)
+            StringAssert.Contains(choice.Value, browser.Click("ddlPrint", Site.Fields("ddlPrint", choice.Key)), "print " & choice.Key)
         Next
         browser.Html = page
         StringAssert.Contains(expected("1"), browser.Click("btnPrint"))

@@ -13,7 +13,7 @@ Public Class Site
     Public Sub New(Optional ByVal signIn As Boolean = True)
         If signIn Then
             Open("/login.aspx")
-            Submit(New Dictionary(Of String, String) From {{"txtUser", "admin"}, {"txtPassword", "admin"}, {"btnLogin", "Sign in"}})
+            Submit(Fields("txtUser", "admin", "txtPassword", "admin", "btnLogin", "Sign in"))
         End If
     End Sub
 
@@ -38,6 +38,15 @@ Public Class Site
             form(f.Key) = f.Value
         Next
         Return Send(New HttpRequestMessage(HttpMethod.Post, Location) With {.Content = New FormUrlEncodedContent(form)})
+    End Function
+
+    ' Form fields from name, value, name, value, ...
+    Public Shared Function Fields(ParamArray pairs() As String) As Dictionary(Of String, String)
+        Dim d As New Dictionary(Of String, String)
+        For i As Integer = 0 To pairs.Length - 1 Step 2
+            d(pairs(i)) = pairs(i + 1)
+        Next
+        Return d
     End Function
 
     ' A postback of the page last read, raised by the control with that id.
