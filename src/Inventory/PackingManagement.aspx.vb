@@ -652,7 +652,7 @@ Partial Class Inventory_PackingManagement
                 Else
                     docHtml.Append("<td style=""text-align:left;""></td>")
                 End If
-                docHtml.Append("<td style=""text-align:left;"">" & objDocData.DocumentInBatchList(idx).DocumentNote & "</td>")
+                docHtml.Append("<td style=""text-align:left;"">" & Server.HtmlEncode(objDocData.DocumentInBatchList(idx).DocumentNote) & "</td>")
                 docHtml.Append("<td></td>")
                 docHtml.Append("</tr>")
             Next
