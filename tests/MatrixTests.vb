@@ -32,8 +32,16 @@ Public Class MatrixTests
         StringAssert.Contains("Found 1  record(s)", browser.Html)
         StringAssert.Contains("&lt;b&gt;Urgent&lt;/b&gt;</td>", browser.Html, "the note is text")
         Assert.That(Cell(id, material, branch), [Is].EqualTo(3D), "added twice, counted once")
-        Dim other As Integer = browser.NewBatch(Site.NewStaff(), request)
-        StringAssert.Contains("already in batch " & Site.Query("SELECT BatchNumber FROM documentbatch WHERE DocumentBatchID = @p0", id).Rows(0)(0), browser.Html)
+        Dim branchB As Integer = Site.NewBranch()
+        Dim second As Integer = Site.NewRequest(branchB, material, 4)
+        browser.Open(Site.PageUrl(staff, "&Action=7&DocumentID=" & id & "&DocumentShopID=1&chk=" & request & "," & branch & "," & second & "," & branchB))
+        StringAssert.Contains("Found 2  record(s)", browser.Html, "two documents in one call")
+        Assert.That(Cell(id, material, branchB), [Is].EqualTo(4D))
+        Dim stranger As Integer = Site.NewStaff()
+        Dim other As Integer = browser.NewBatch(stranger)
+        Dim third As Integer = Site.NewRequest(branch, material, 1)
+        browser.Open(Site.PageUrl(stranger, "&Action=7&DocumentID=" & other & "&DocumentShopID=1&chk=" & request & "," & branch & "," & third & "," & branch))
+        StringAssert.Contains("already in batch " & Site.Query("SELECT BatchNumber FROM documentbatch WHERE DocumentBatchID = @p0", id).Rows(0)(0), browser.Html, "a refused document is not hidden by the next one")
         Assert.That(Cell(other, material, branch), [Is].Null)
     End Sub
 

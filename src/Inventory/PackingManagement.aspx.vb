@@ -1483,9 +1483,10 @@ Partial Class Inventory_PackingManagement
     Function AddRequestDocumentToBatch(ByVal docData As RequestAndPrepareBatch_Data, ByVal docParam() As String, ByRef resultText As String) As Boolean
         Dim isSuccess As Boolean = True
 
-        For i As Integer = 0 To docParam.Length - 1
-            If Not objInv.RequestPrepareBatch_AddDocumentDataInToBatch(docParam(0), docParam(1), docData, resultText) Then
+        For i As Integer = 0 To docParam.Length - 1 Step 2
+            If Not objInv.RequestPrepareBatch_AddDocumentDataInToBatch(docParam(i), docParam(i + 1), docData, resultText) Then
                 isSuccess = False
+                Exit For
             Else
                 isSuccess = True
             End If
