@@ -723,7 +723,7 @@ Partial Class Inventory_PackingManagement
                 Dim strFilter As String = ""
                 Dim currentStock As Decimal = 0
                 Dim subCurrentStock As Decimal = 0
-                If Not docData.PrepareMatrixBatchData.BatchData.BatchTransferProperty.DisplayCurrentStockInMatrix Then
+                If Not docData.PrepareMatrixBatchData.BatchData.BatchTransferProperty Is Nothing AndAlso Not docData.PrepareMatrixBatchData.BatchData.BatchTransferProperty.DisplayCurrentStockInMatrix Then
                     strFilter = "productid=" & docData.PrepareMatrixBatchData.MaterialInMatrixList(i1).MaterialData.MaterialID
                     Dim dataStockRows() As DataRow = dtStockForTransfer.Select(strFilter)
                     If dataStockRows.GetUpperBound(0) >= 0 Then
