@@ -51,7 +51,7 @@
 </form>
 <script>
 document.getElementById('chks_11') && document.getElementById('chks_11').addEventListener('click', function () { document.querySelectorAll('.chks_12').forEach(function (c) { c.checked = document.getElementById('chks_11').checked; }); });
-function saveAllMaterial() { var q = new URLSearchParams(location.search); q.set('DocumentID', document.getElementById('hdfDocumentID').value); q.set('DocumentShopID', document.getElementById('hdfDocumentShopID').value); q.set('Action', '8'); q.set('id', Array.prototype.map.call(document.querySelectorAll('.txtMV'), function (t) { return t.name + '|' + (t.value || '0'); }).join(',')); fetch('PackingManagement.aspx?' + q).then(function () { q.delete('id'); q.set('Action', '2'); location.search = q; }); }
+function saveAllMaterial() { var q = new URLSearchParams(location.search); q.set('DocumentID', document.getElementById('hdfDocumentID').value); q.set('DocumentShopID', document.getElementById('hdfDocumentShopID').value); q.set('Action', '8'); q.set('id', Array.prototype.map.call(document.querySelectorAll('.txtMV'), function (t) { return t.name + '|' + (t.value || '0'); }).join(',')); fetch('PackingManagement.aspx?' + q).then(function (r) { return r.text(); }).then(function (t) { var m = new DOMParser().parseFromString(t, 'text/html').getElementById('msgResponse'); if (m && m.textContent) { alert(m.textContent); } q.delete('id'); q.set('Action', '2'); location.search = q; }); }
 </script>
 </body>
 </html>

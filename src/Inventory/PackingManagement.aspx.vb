@@ -361,7 +361,7 @@ Partial Class Inventory_PackingManagement
                                     End If
                                 Next
                                 If LoadNewDocument(Request.QueryString("DocumentShopID"), Request.QueryString("DocumentID"), 0, 0, shopMsg) Then
-                                    Call UpdateAmountOfMaterialInBatch(docData, shopIDIndex, arrRowIndex, arrColIndex, arrNewAmount, shopMsg)
+                                    If Not UpdateAmountOfMaterialInBatch(docData, shopIDIndex, arrRowIndex, arrColIndex, arrNewAmount, shopMsg) Then msgResponse.Text = shopMsg
                                 End If
 
                                 Text += "" & Format(DateTime.Now, "yyyy-MM-dd HH:mm:ss")
