@@ -1548,7 +1548,7 @@ Partial Class Inventory_PackingManagement
         If objInv.RequestPrepareBatch_ApproveBatch(staffID, docData.RequestBatchData, docData, resultText) Then
 
             text1 &= ("" & Format(DateTime.Now, "yyyy-MM-dd HH:mm:ss").ToString() & vbTab)
-            CLRUtility.Utilitys.WriteErrorLogFile(Server.MapPath("../LogFiles"), "ApproveDocument", LoadTime.ToString(), "PackingDocument")
+            CLRUtility.Utilitys.WriteErrorLogFile(Server.MapPath("../LogFiles"), "ApproveDocument", text1.ToString(), "PackingDocument")
 
             Return True
         Else
