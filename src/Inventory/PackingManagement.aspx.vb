@@ -1628,20 +1628,20 @@ Partial Class Inventory_PackingManagement
             Exit Sub
         End Try
         Dim docID As Integer = 0
-        Dim docID2 As Integer = 0
+        Dim docShopID As Integer = 0
         Dim resultText As String = ""
         If Request.QueryString("Action") Is Nothing Or Request.QueryString("Action") = 1 Then
             docID = hdfDocumentID.Value
-            docID2 = hdfDocumentShopID.Value
+            docShopID = hdfDocumentShopID.Value
         Else
             If Not Request.QueryString("DocumentID") Is Nothing Then
                 docID = Request.QueryString("DocumentID")
             End If
             If Not Request.QueryString("DocumentShopID") Is Nothing Then
-                docID2 = Request.QueryString("DocumentShopID")
+                docShopID = Request.QueryString("DocumentShopID")
             End If
         End If
-        If LoadNewDocument(docID2, docID, 0, 0, resultText) Then
+        If LoadNewDocument(docShopID, docID, 0, 0, resultText) Then
             Dim DueDate As New DateTime
             Try
                 If RdoDues_DdlDay.SelectedValue > -1 And RdoDues_DdlMonth.SelectedValue > -1 And RdoDues_DdlYear.SelectedValue > -1 Then
@@ -1669,22 +1669,22 @@ Partial Class Inventory_PackingManagement
     Protected Sub btnCancelDocment_ServerClick(sender As Object, e As EventArgs) Handles btnCancelDocment.ServerClick
         Dim resultText As String = ""
 
-        Dim docID, docID2 As Integer
+        Dim docID, docShopID As Integer
 
         docID = 0
-        docID2 = 0
+        docShopID = 0
         If Request.QueryString("Action") Is Nothing Or Request.QueryString("Action") = 1 Then
             docID = hdfDocumentID.Value
-            docID2 = hdfDocumentShopID.Value
+            docShopID = hdfDocumentShopID.Value
         Else
             If Not Request.QueryString("DocumentID") Is Nothing Then
                 docID = Request.QueryString("DocumentID")
             End If
             If Not Request.QueryString("DocumentShopID") Is Nothing Then
-                docID2 = Request.QueryString("DocumentShopID")
+                docShopID = Request.QueryString("DocumentShopID")
             End If
         End If
-        If LoadNewDocument(docID2, docID, 0, 0, resultText) Then
+        If LoadNewDocument(docShopID, docID, 0, 0, resultText) Then
             If Not CancelDocment(docData, resultText) Then
                 msgResponse.Text = resultText
                 Dim foundDocument As Boolean = False
@@ -1715,23 +1715,23 @@ Partial Class Inventory_PackingManagement
 
         Dim resultText As String = ""
 
-        Dim docID, docID2 As Integer
+        Dim docID, docShopID As Integer
 
         docID = 0
-        docID2 = 0
+        docShopID = 0
         If Request.QueryString("Action") Is Nothing Or Request.QueryString("Action") = 1 Then
             docID = hdfDocumentID.Value
-            docID2 = hdfDocumentShopID.Value
+            docShopID = hdfDocumentShopID.Value
         Else
             If Not Request.QueryString("DocumentID") Is Nothing Then
                 docID = Request.QueryString("DocumentID")
             End If
             If Not Request.QueryString("DocumentShopID") Is Nothing Then
-                docID2 = Request.QueryString("DocumentShopID")
+                docShopID = Request.QueryString("DocumentShopID")
             End If
         End If
         Dim dtMaterialInStock As List(Of MaterialTransferAndCurrentAmount_Data) = New List(Of MaterialTransferAndCurrentAmount_Data)
-        If LoadNewDocument(docID2, docID, 0, 0, resultText) Then
+        If LoadNewDocument(docShopID, docID, 0, 0, resultText) Then
             If CheckMaterialInSockForTransfer(docData, dtMaterialInStock) Then
 
                 If Not ApproveDocument(docData, resultText) Then
@@ -1864,23 +1864,23 @@ Partial Class Inventory_PackingManagement
             Case 4
                 Dim resultText As String = ""
 
-                Dim docID, docID2 As Integer
+                Dim docID, docShopID As Integer
 
                 docID = 0
-                docID2 = 0
+                docShopID = 0
                 If Request.QueryString("Action") Is Nothing Or Request.QueryString("Action") = 1 Then
                     docID = hdfDocumentID.Value
-                    docID2 = hdfDocumentShopID.Value
+                    docShopID = hdfDocumentShopID.Value
                 Else
                     If Not Request.QueryString("DocumentID") Is Nothing Then
                         docID = Request.QueryString("DocumentID")
                     End If
                     If Not Request.QueryString("DocumentShopID") Is Nothing Then
-                        docID2 = Request.QueryString("DocumentShopID")
+                        docShopID = Request.QueryString("DocumentShopID")
                     End If
                 End If
                 Dim dtMaterialInStock As List(Of MaterialTransferAndCurrentAmount_Data) = New List(Of MaterialTransferAndCurrentAmount_Data)
-                If LoadNewDocument(docID2, docID, 0, 0, resultText) Then
+                If LoadNewDocument(docShopID, docID, 0, 0, resultText) Then
                     Call PrepareDataForExport(docData.RequestBatchData, FocusControl.Initail, 1)
                 End If
         End Select
@@ -1893,23 +1893,23 @@ Partial Class Inventory_PackingManagement
     Protected Sub btnExprotToExcel_ServerClick(sender As Object, e As EventArgs) Handles btnExprotToExcel.ServerClick
         Dim resultText As String = ""
 
-        Dim docID, docID2 As Integer
+        Dim docID, docShopID As Integer
 
         docID = 0
-        docID2 = 0
+        docShopID = 0
         If Request.QueryString("Action") Is Nothing Or Request.QueryString("Action") = 1 Then
             docID = hdfDocumentID.Value
-            docID2 = hdfDocumentShopID.Value
+            docShopID = hdfDocumentShopID.Value
         Else
             If Not Request.QueryString("DocumentID") Is Nothing Then
                 docID = Request.QueryString("DocumentID")
             End If
             If Not Request.QueryString("DocumentShopID") Is Nothing Then
-                docID2 = Request.QueryString("DocumentShopID")
+                docShopID = Request.QueryString("DocumentShopID")
             End If
         End If
         Dim dtMaterialInStock As List(Of MaterialTransferAndCurrentAmount_Data) = New List(Of MaterialTransferAndCurrentAmount_Data)
-        If LoadNewDocument(docID2, docID, 0, 0, resultText) Then
+        If LoadNewDocument(docShopID, docID, 0, 0, resultText) Then
             Call PrepareDataForExport(docData.RequestBatchData, FocusControl.Initail, 1)
         End If
     End Sub
