@@ -61,7 +61,7 @@ Partial Class Inventory_PackingManagement
     Dim p3 As String
     Dim p4 As String
     Dim ReceiveSetting As New PropertyValue_Data
-    Dim zDate As DateTime
+    Dim defaultDueDate As DateTime
 
     Dim LoadTime As String = ""
     Dim LoadTime_Page As String = ""
@@ -119,12 +119,12 @@ Partial Class Inventory_PackingManagement
             InvC = New System.Globalization.CultureInfo("en-US")
             If ReceiveSetting.PrintDefaultCystalOrPrintOtherCystal = 1 Then
                 If DocumentTypeID = 1002 Then
-                    zDate = DateTime.Now.AddDays(2)
+                    defaultDueDate = DateTime.Now.AddDays(2)
                 Else
-                    zDate = DateTime.Now.AddDays(1)
+                    defaultDueDate = DateTime.Now.AddDays(1)
                 End If
             Else
-                zDate = DateTime.Now
+                defaultDueDate = DateTime.Now
             End If
             If Not Page.IsPostBack Then
                 Call ShowYear(0)
@@ -137,9 +137,9 @@ Partial Class Inventory_PackingManagement
                 RdoDocs_DdlDay.SelectedValue = Now().Day
                 Call ShowDueDay()
                 If ReceiveSetting.PrintDefaultCystalOrPrintOtherCystal = 1 Then
-                    RdoDues_DdlYear.SelectedValue = zDate.Year
-                    RdoDues_DdlMonth.SelectedValue = zDate.Month
-                    RdoDues_DdlDay.SelectedValue = zDate.Day
+                    RdoDues_DdlYear.SelectedValue = defaultDueDate.Year
+                    RdoDues_DdlMonth.SelectedValue = defaultDueDate.Month
+                    RdoDues_DdlDay.SelectedValue = defaultDueDate.Day
                 Else
                     RdoDues_DdlYear.SelectedValue = -1
                     RdoDues_DdlMonth.SelectedValue = -1
@@ -586,9 +586,9 @@ Partial Class Inventory_PackingManagement
         txtNote.Text = objDocData.BatchNote
         If objDocData.BatchDeliveryDate = Nothing Then
             If ReceiveSetting.PrintDefaultCystalOrPrintOtherCystal = 1 Then
-                RdoDues_DdlDay.SelectedValue = zDate.Day
-                RdoDues_DdlMonth.SelectedValue = zDate.Month
-                RdoDues_DdlYear.SelectedValue = zDate.Year
+                RdoDues_DdlDay.SelectedValue = defaultDueDate.Day
+                RdoDues_DdlMonth.SelectedValue = defaultDueDate.Month
+                RdoDues_DdlYear.SelectedValue = defaultDueDate.Year
 
             Else
                 RdoDues_DdlDay.SelectedValue = -1
@@ -886,9 +886,9 @@ Partial Class Inventory_PackingManagement
         txtNote.Text = objDocData.BatchNote
         If objDocData.BatchDeliveryDate = Nothing Then
             If ReceiveSetting.PrintDefaultCystalOrPrintOtherCystal = 1 Then
-                RdoDues_DdlDay.SelectedValue = zDate.Day
-                RdoDues_DdlMonth.SelectedValue = zDate.Month
-                RdoDues_DdlYear.SelectedValue = zDate.Year
+                RdoDues_DdlDay.SelectedValue = defaultDueDate.Day
+                RdoDues_DdlMonth.SelectedValue = defaultDueDate.Month
+                RdoDues_DdlYear.SelectedValue = defaultDueDate.Year
 
             Else
                 RdoDues_DdlDay.SelectedValue = -1
