@@ -1751,20 +1751,20 @@ Partial Class Inventory_PackingManagement
             Else
 
                 Dim dt As DataTable = New DataTable
-                Dim AllowTAWNIS As Integer = 0
+                Dim allowTransferWhenNoMaterialInStock As Integer = 0
                 dt = objDB.List("SELECT AllowTranferWhenNoMaterialInStock FROM property", objCnn)
 
 
                 If dt.Rows.Count > 0 Then
-                    AllowTAWNIS = CInt(dt.Rows(0)("AllowTranferWhenNoMaterialInStock"))
+                    allowTransferWhenNoMaterialInStock = CInt(dt.Rows(0)("AllowTranferWhenNoMaterialInStock"))
                 Else
-                    AllowTAWNIS = 0
+                    allowTransferWhenNoMaterialInStock = 0
                 End If
 
                 Dim scriptText As String = ""
                 scriptText = "window.open('MaterialInSockForTransfer.aspx?Action=2&DocumentID=" & hdfDocumentID.Value & "&DocumentShopID=" & hdfDocumentShopID.Value & pms_url & "','_blank','location=1,status=1,scrollbars=1,width=800,height=600')"
                 Page.ClientScript.RegisterStartupScript(Me.GetType(), "KEY", scriptText, True)
-                If AllowTAWNIS <> 0 Then
+                If allowTransferWhenNoMaterialInStock <> 0 Then
                     If Not ApproveDocument(docData, resultText) Then
                         msgResponse.Text = resultText
                         Dim foundDocument As Boolean = False
