@@ -67,7 +67,7 @@ Partial Class Inventory_PackingManagement
     Dim LoadTime_Page As String = ""
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         If User.Identity.IsAuthenticated Then
-            LoadTime_Page = LoadTime_Page & "Page Loading : " & Format(DateTime.Now, "yyyy-MM-dd HH:mm:ss").ToString()
+            LoadTime_Page = LoadTime_Page & "Page Loading : " & Format(DateTime.Now, "yyyy-MM-dd HH:mm:ss")
 
             If objCnn.State <> ConnectionState.Open Then
                 objCnn = objDB.EstablishConnection()
@@ -364,8 +364,8 @@ Partial Class Inventory_PackingManagement
                                     If Not UpdateAmountOfMaterialInBatch(docData, shopIDIndex, arrRowIndex, arrColIndex, arrNewAmount, shopMsg) Then msgResponse.Text = shopMsg
                                 End If
 
-                                Text += "" & Format(DateTime.Now, "yyyy-MM-dd HH:mm:ss")
-                                CLRUtility.Utilitys.WriteErrorLogFile(Server.MapPath("../LogFiles"), "SaveAllMaterials", Text.ToString(), "PackingDocument")
+                                Text += Format(DateTime.Now, "yyyy-MM-dd HH:mm:ss")
+                                CLRUtility.Utilitys.WriteErrorLogFile(Server.MapPath("../LogFiles"), "SaveAllMaterials", Text, "PackingDocument")
                                 objCnn.Close()
                             Catch ex As Exception
                                 objCnn.Close()
@@ -636,7 +636,7 @@ Partial Class Inventory_PackingManagement
         Dim matrixDataInDoroHtml = New StringBuilder()
         Dim matrixDataInDoroFooterHtml = New StringBuilder()
         Dim text1 As String = ""
-        text1 &= "Create HTML :  " & Format(DateTime.Now, "yyyy-MM-dd HH:mm:ss").ToString()
+        text1 &= "Create HTML :  " & Format(DateTime.Now, "yyyy-MM-dd HH:mm:ss")
         'Snippet-- Create Document --
         If objDocData.DocumentInBatchList.Count > 0 Then
             For idx = 0 To objDocData.DocumentInBatchList.Count - 1
@@ -681,7 +681,7 @@ Partial Class Inventory_PackingManagement
             matrixDataInDoroHtml.Append("<th nowrap=""nowrap"" style=""width: 150px;"">" & lh7.Text & "</th>") 'Material Name
             matrixDataInDoroHtml.Append("<th nowrap=""nowrap"">" & lh8.Text & "</th>") 'Unit
             For i As Integer = 0 To docData.PrepareMatrixBatchData.InventoryListInBatch.Count - 1
-                matrixDataInDoroHtml.Append("<th nowrap=""nowrap"" >" & docData.PrepareMatrixBatchData.InventoryListInBatch(i).InventoryName.ToString() & "</th>")
+                matrixDataInDoroHtml.Append("<th nowrap=""nowrap"" >" & docData.PrepareMatrixBatchData.InventoryListInBatch(i).InventoryName & "</th>")
             Next
             matrixDataInDoroHtml.Append("<th nowrap=""nowrap"" >" & lh9.Text & "</th>") 'Total
 
@@ -696,11 +696,11 @@ Partial Class Inventory_PackingManagement
 
             matrixDataInDoroHtml.Append("<tbody>")
             For i1 As Integer = 0 To docData.PrepareMatrixBatchData.MaterialInMatrixList.Count - 1
-                matrixDataInDoroHtml.Append("<tr title=""" & docData.PrepareMatrixBatchData.MaterialInMatrixList(i1).MaterialData.MaterialCode.ToString() & ":" & docData.PrepareMatrixBatchData.MaterialInMatrixList(i1).MaterialData.MaterialName.ToString() & """>")
+                matrixDataInDoroHtml.Append("<tr title=""" & docData.PrepareMatrixBatchData.MaterialInMatrixList(i1).MaterialData.MaterialCode & ":" & docData.PrepareMatrixBatchData.MaterialInMatrixList(i1).MaterialData.MaterialName & """>")
                 matrixDataInDoroHtml.Append("<td style=""text-align:center;"">" & (i1 + 1) & "</td>")
-                matrixDataInDoroHtml.Append("<td>" & docData.PrepareMatrixBatchData.MaterialInMatrixList(i1).MaterialData.MaterialCode.ToString() & "</td>")
-                matrixDataInDoroHtml.Append("<td>" & docData.PrepareMatrixBatchData.MaterialInMatrixList(i1).MaterialData.MaterialName.ToString() & "</td>")
-                matrixDataInDoroHtml.Append("<td>" & docData.PrepareMatrixBatchData.MaterialInMatrixList(i1).MaterialData.UnitLargeName.ToString() & "</td>")
+                matrixDataInDoroHtml.Append("<td>" & docData.PrepareMatrixBatchData.MaterialInMatrixList(i1).MaterialData.MaterialCode & "</td>")
+                matrixDataInDoroHtml.Append("<td>" & docData.PrepareMatrixBatchData.MaterialInMatrixList(i1).MaterialData.MaterialName & "</td>")
+                matrixDataInDoroHtml.Append("<td>" & docData.PrepareMatrixBatchData.MaterialInMatrixList(i1).MaterialData.UnitLargeName & "</td>")
                 For i11 As Integer = 0 To docData.PrepareMatrixBatchData.MaterialInMatrixList(i1).MaterialInInventoryList.Count - 1
                     If objDocData.BatchStatus = 1 Then
                         If docData.PrepareMatrixBatchData.MaterialInMatrixList(i1).MaterialInInventoryList(i11).DisplayAmount > 0.0 Then
@@ -776,9 +776,9 @@ Partial Class Inventory_PackingManagement
         TRMatrixDataDoro.Visible = True
         TRMatrixDataDoro.Text = matrixDataInDoroHtml.ToString()
 
-        text1 &= vbTab & Format(DateTime.Now, "yyyy-MM-dd HH:mm:ss").ToString()
+        text1 &= vbTab & Format(DateTime.Now, "yyyy-MM-dd HH:mm:ss")
         Dim strText As String = ""
-        strText &= "End : " & Format(DateTime.Now, "yyyy-MM-dd HH:mm:ss").ToString()
+        strText &= "End : " & Format(DateTime.Now, "yyyy-MM-dd HH:mm:ss")
     End Sub
 
 
@@ -923,7 +923,7 @@ Partial Class Inventory_PackingManagement
         Dim matrixDataInDoroHtml = New StringBuilder()
         Dim matrixDataInDoroFooterHtml = New StringBuilder()
         Dim text1 As String = ""
-        text1 &= "Create HTML :  " & Format(DateTime.Now, "yyyy-MM-dd HH:mm:ss").ToString()
+        text1 &= "Create HTML :  " & Format(DateTime.Now, "yyyy-MM-dd HH:mm:ss")
 
         '''' Material In Document
         Dim shopTotalLargeAmount As Decimal = 0
@@ -946,7 +946,7 @@ Partial Class Inventory_PackingManagement
             matrixDataInDoroHtml.Append("<th nowrap=""nowrap"" style=""width: 150px;"">" & lh7.Text & "</th>") 'Material Name
             matrixDataInDoroHtml.Append("<th nowrap=""nowrap"">" & lh8.Text & "</th>") 'Unit
             For i As Integer = 0 To docData.PrepareMatrixBatchData.InventoryListInBatch.Count - 1
-                matrixDataInDoroHtml.Append("<th nowrap=""nowrap"" >" & docData.PrepareMatrixBatchData.InventoryListInBatch(i).InventoryName.ToString() & "</th>")
+                matrixDataInDoroHtml.Append("<th nowrap=""nowrap"" >" & docData.PrepareMatrixBatchData.InventoryListInBatch(i).InventoryName & "</th>")
             Next
             matrixDataInDoroHtml.Append("<th nowrap=""nowrap"" >" & lh9.Text & "</th>") 'Total
 
@@ -961,11 +961,11 @@ Partial Class Inventory_PackingManagement
 
             matrixDataInDoroHtml.Append("<tbody>")
             For i1 As Integer = 0 To docData.PrepareMatrixBatchData.MaterialInMatrixList.Count - 1
-                matrixDataInDoroHtml.Append("<tr title=""" & docData.PrepareMatrixBatchData.MaterialInMatrixList(i1).MaterialData.MaterialCode.ToString() & ":" & docData.PrepareMatrixBatchData.MaterialInMatrixList(i1).MaterialData.MaterialName.ToString() & """>")
+                matrixDataInDoroHtml.Append("<tr title=""" & docData.PrepareMatrixBatchData.MaterialInMatrixList(i1).MaterialData.MaterialCode & ":" & docData.PrepareMatrixBatchData.MaterialInMatrixList(i1).MaterialData.MaterialName & """>")
                 matrixDataInDoroHtml.Append("<td style=""text-align:center;"">" & (i1 + 1) & "</td>")
-                matrixDataInDoroHtml.Append("<td>" & docData.PrepareMatrixBatchData.MaterialInMatrixList(i1).MaterialData.MaterialCode.ToString() & "</td>")
-                matrixDataInDoroHtml.Append("<td>" & docData.PrepareMatrixBatchData.MaterialInMatrixList(i1).MaterialData.MaterialName.ToString() & "</td>")
-                matrixDataInDoroHtml.Append("<td>" & docData.PrepareMatrixBatchData.MaterialInMatrixList(i1).MaterialData.UnitLargeName.ToString() & "</td>")
+                matrixDataInDoroHtml.Append("<td>" & docData.PrepareMatrixBatchData.MaterialInMatrixList(i1).MaterialData.MaterialCode & "</td>")
+                matrixDataInDoroHtml.Append("<td>" & docData.PrepareMatrixBatchData.MaterialInMatrixList(i1).MaterialData.MaterialName & "</td>")
+                matrixDataInDoroHtml.Append("<td>" & docData.PrepareMatrixBatchData.MaterialInMatrixList(i1).MaterialData.UnitLargeName & "</td>")
                 For i11 As Integer = 0 To docData.PrepareMatrixBatchData.MaterialInMatrixList(i1).MaterialInInventoryList.Count - 1
                     If docData.PrepareMatrixBatchData.MaterialInMatrixList(i1).MaterialInInventoryList(i11).DisplayAmount > 0.0 Then
                         matrixDataInDoroHtml.Append("<td style=""text-align:center;"">" & docData.PrepareMatrixBatchData.MaterialInMatrixList(i1).MaterialInInventoryList(i11).DisplayAmount.ToString(formatObject.MaterialQtyFormat, InvC) & "</td>")
@@ -1269,7 +1269,7 @@ Partial Class Inventory_PackingManagement
         Dim stockUse As New System.Text.StringBuilder()
         Try
             If Not objInv.Batch_UpdateMaterialAmountInMatrix(materialId, materialUnitId, shopId, newAmount, docData.PrepareMatrixBatchData, resultText) Then
-                CLRUtility.Utilitys.WriteErrorLogFile(Server.MapPath("../LogFiles"), "SaveAllMaterials", resultText.ToString(), "PackingDocument")
+                CLRUtility.Utilitys.WriteErrorLogFile(Server.MapPath("../LogFiles"), "SaveAllMaterials", resultText, "PackingDocument")
                 Return False
             End If
 
@@ -1543,12 +1543,12 @@ Partial Class Inventory_PackingManagement
 
     Function ApproveDocument(ByRef docData As RequestAndPrepareBatch_Data, ByRef resultText As String) As Boolean
         Dim text1 As String = ""
-        text1 &= ("StartTime : " & Format(DateTime.Now, "yyyy-MM-dd HH:mm:ss").ToString() & vbTab)
+        text1 &= "StartTime : " & Format(DateTime.Now, "yyyy-MM-dd HH:mm:ss") & vbTab
 
         If objInv.RequestPrepareBatch_ApproveBatch(staffID, docData.RequestBatchData, docData, resultText) Then
 
-            text1 &= ("" & Format(DateTime.Now, "yyyy-MM-dd HH:mm:ss").ToString() & vbTab)
-            CLRUtility.Utilitys.WriteErrorLogFile(Server.MapPath("../LogFiles"), "ApproveDocument", text1.ToString(), "PackingDocument")
+            text1 &= Format(DateTime.Now, "yyyy-MM-dd HH:mm:ss") & vbTab
+            CLRUtility.Utilitys.WriteErrorLogFile(Server.MapPath("../LogFiles"), "ApproveDocument", text1, "PackingDocument")
 
             Return True
         Else
@@ -1577,20 +1577,20 @@ Partial Class Inventory_PackingManagement
     End Function
 
     Function LoadNewDocument(ByVal ShopID As Integer, ByVal DocID As Integer, ByVal oldShopID As Integer, ByVal oldDocID As Integer, ByRef resultText As String) As Boolean
-        LoadTime = LoadTime & ("Load Document : " & Format(DateTime.Now, "yyyy-MM-dd HH:mm:ss").ToString())
+        LoadTime = LoadTime & "Load Document : " & Format(DateTime.Now, "yyyy-MM-dd HH:mm:ss")
         If objInv.RequestPrepareBatch_LoadDocumentBatchDetail(DocID, ShopID, oldDocID, oldShopID, docData, resultText) Then
             hdfDocumentID.Value = docData.RequestBatchData.DocumentBatchID
             hdfDocumentShopID.Value = docData.RequestBatchData.DocumentShopID
 
 
-            LoadTime = LoadTime & vbTab & Format(DateTime.Now, "yyyy-MM-dd HH:mm:ss").ToString()
+            LoadTime = LoadTime & vbTab & Format(DateTime.Now, "yyyy-MM-dd HH:mm:ss")
 
             Return True
         Else
             hdfDocumentID.Value = docData.RequestBatchData.DocumentBatchID
             hdfDocumentShopID.Value = docData.RequestBatchData.DocumentShopID
 
-            LoadTime = LoadTime & vbTab & Format(DateTime.Now, "yyyy-MM-dd HH:mm:ss").ToString()
+            LoadTime = LoadTime & vbTab & Format(DateTime.Now, "yyyy-MM-dd HH:mm:ss")
             Return False
         End If
     End Function
@@ -1651,7 +1651,7 @@ Partial Class Inventory_PackingManagement
                 Exit Sub
             End Try
             If Not SaveDocument(InvId, DocDate, txtNote.Text, DueDate, resultText) Then
-                msgResponse.Text = (resultText)
+                msgResponse.Text = resultText
                 Dim foundDocument As Boolean = False
                 Call CheckDocument(staffID, resultText, foundDocument, docData.RequestBatchData)
                 Call DisableButton(docData.RequestBatchData)
