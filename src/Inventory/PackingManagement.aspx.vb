@@ -285,19 +285,17 @@ Partial Class Inventory_PackingManagement
                             Dim chk As String = ""
                             chk = Request.QueryString("chk")
                             Dim arrchk() As String = New String() {}
-                            Dim str As String = ""
                             If chk <> "" Then
-                                str = chk
-                                If str.IndexOf(",") >= 0 Then
+                                If chk.IndexOf(",") >= 0 Then
                                     Dim StrT() As String
-                                    StrT = str.Split(",")
+                                    StrT = chk.Split(",")
                                     For i As Integer = 0 To StrT.Length - 1
                                         ReDim Preserve arrchk(arrchk.Length)
                                         arrchk(arrchk.Length - 1) = StrT(i)
                                     Next
                                 Else
                                     ReDim Preserve arrchk(arrchk.Length)
-                                    arrchk(arrchk.Length - 1) = str
+                                    arrchk(arrchk.Length - 1) = chk
                                 End If
                             End If
                             If arrchk.Count > 0 Then
@@ -1750,9 +1748,8 @@ Partial Class Inventory_PackingManagement
 
             Else
 
-                Dim dt As DataTable = New DataTable
                 Dim allowTransferWhenNoMaterialInStock As Integer = 0
-                dt = objDB.List("SELECT AllowTranferWhenNoMaterialInStock FROM property", objCnn)
+                Dim dt As DataTable = objDB.List("SELECT AllowTranferWhenNoMaterialInStock FROM property", objCnn)
 
 
                 If dt.Rows.Count > 0 Then
@@ -1791,21 +1788,17 @@ Partial Class Inventory_PackingManagement
         Dim chk As String = ""
         Dim arrchk() As String = New String() {}
         chk = Request.Form("chk")
-        Dim str As String = ""
         If chk <> "" Then
-            str = chk
-            If str.IndexOf(",") >= 0 Then
+            If chk.IndexOf(",") >= 0 Then
                 Dim StrT() As String
-                StrT = str.Split(",")
-                arrchk = New String() {}
+                StrT = chk.Split(",")
                 For i As Integer = 0 To StrT.Length - 1
                     ReDim Preserve arrchk(arrchk.Length)
                     arrchk(arrchk.Length - 1) = StrT(i)
                 Next
             Else
-                arrchk = New String() {}
                 ReDim Preserve arrchk(arrchk.Length)
-                arrchk(arrchk.Length - 1) = str
+                arrchk(arrchk.Length - 1) = chk
             End If
         End If
 
