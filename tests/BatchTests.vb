@@ -1,8 +1,8 @@
 Imports POSInventoryPOROModule
 Imports POSMySQL.POSControl
 
-' A batch's life on the page: create, open, save, approve, cancel, open from a request document
-' (J3, J4, J8, J9, J10, J13), and the rules under them.
+' A batch's life on the page: create, open, save, approve, cancel, open from a request document,
+' and the rules under them.
 <TestFixture>
 Public Class BatchTests
 

@@ -1,5 +1,5 @@
 ' Work inside a batch: add and remove request documents, save the matrix's amounts, export, print
-' and search links (J5, J6, J7, J11, J12), and the rules under them.
+' and search links, and the rules under them.
 <TestFixture>
 Public Class MatrixTests
 

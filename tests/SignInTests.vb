@@ -1,6 +1,6 @@
 Imports ClsWebInventory
 
-' Sign in, open the page, keep strangers out, sign out (J1, J2, J14), and the rules under them.
+' Sign in, open the page, keep strangers out, sign out, and the rules under them.
 <TestFixture>
 Public Class SignInTests
 
